@@ -97,7 +97,7 @@ Partial Class CareDesk_PatientSearch
                 AppSearch.Visible = True
             Catch ex As Exception
                 _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
-                Response.Redirect("ErrorForm.aspx?Message=Failed to Load Search Appointment Details.")
+                Response.Redirect("../ErrorForm.aspx?Message=Failed to Load Search Appointment Details.")
             Finally
                 dtDoctor.Dispose()
                 dtWait.Dispose()
@@ -374,9 +374,9 @@ Partial Class CareDesk_PatientSearch
                 End If
 
                 If txtDoctor.Value <> "" Then
-                    grdPatients.Columns(4).Visible = False
+                    grdPatients.Columns(5).Visible = False
                 Else
-                    grdPatients.Columns(4).Visible = True
+                    grdPatients.Columns(5).Visible = True
                 End If
 
                 grdPatients.DataSource = dt
@@ -422,7 +422,7 @@ Partial Class CareDesk_PatientSearch
                 e.Row.Cells(3).Text = objGenFun.GetDateString(dt, "dd/MM/yyyy")
             End If
             If txtDoctor.Value <> "" Then
-                e.Row.Cells(4).Visible = False
+                e.Row.Cells(5).Visible = False
             End If
             If Request("DModule") <> "GS" Then
                 grdPatients.Columns(10).Visible = False

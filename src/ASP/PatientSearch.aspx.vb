@@ -1339,7 +1339,7 @@ Namespace ASP
             UpdatePanel2 = gridPanel
             gridPanel.ContentTemplate = New CompiledTemplateBuilder(New BuildTemplateMethod(AddressOf BuildGridPanelContent))
             gridPanel.ID = "UpdatePanel2"
-            CType(gridPanel, IAttributeAccessor).SetAttribute("style", "width: 100%; height: 100%;")
+            TryCast(CObj(gridPanel), IAttributeAccessor)?.SetAttribute("style", "width: 100%; height: 100%;")
             BuildUpdatePanel2Triggers(gridPanel.Triggers)
             Return gridPanel
         End Function
