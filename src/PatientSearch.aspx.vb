@@ -58,6 +58,7 @@ Partial Class CareDesk_PatientSearch
             divDocSel.Visible = False
 
             dtDr = objDoc.GetUserWiseDoctors(Session("UserCode"), "", Session("HoCode"))
+            RunScript("var UserDoctors = " & New Script.Serialization.JavaScriptSerializer().Serialize(dtDr.Rows.Cast(Of DataRow).Select(Function(r) New With {.DoCode = r("DoCode"), .DocName = r("DocName")})) & ";")
 
             Try
                 If Request("SearchBy") <> "" Then

@@ -14,6 +14,7 @@ Public Class SiteTests
         Dim withoutRight As New Browser("U1")
         Assert.Contains("id=""ctl00_DoctorContentPlaceHolder_chkVisitSearch"" type=""checkbox"" style=""display: none;", withoutRight.Page)
         Assert.Equal("False", withoutRight.Fields()(Browser.Prefix & "hdnAllDocVisitSearch"))
+        Assert.Contains("var UserDoctors = [{""DoCode"":""D1"",""DocName"":""DR ONE""}];", withoutRight.Page)
     End Sub
 
     <Fact>
@@ -72,6 +73,7 @@ Public Class SiteTests
         Assert.Equal({"HN000002"}, b.GridPatients("GrdViewIPVisitSearch"))
         Assert.Empty(b.GridPatients("GrdViewOPVisitSearch"))
         Assert.Contains("$('#SearchListByVisitDiv').show();", b.Page)
+        Assert.Matches("</div>\s*<div id=""SearchListByVisitDiv"">\s*<div id=""divOPListBS"">", b.Page)
     End Sub
 
     <Fact>
@@ -108,6 +110,7 @@ Public Class SiteTests
         Dim b As New Browser("U2")
         b.Get(Browser.PageUrl & "?DModule=GS")
         Assert.Contains("$('#lblModuleTitle').html('DIALYSIS');", b.Page)
+        Assert.Contains("<div id=""DivOPIP""", b.Page)
         b.Post(Search, "OptOP", "OptIP", "txtSearchFullName", "SMITH")
         Assert.Equal({"HN000002"}, b.GridPatients("grdPatients"))
         Assert.Contains(">Consult/Admit Date</th>", b.Page)

@@ -1301,7 +1301,7 @@ Namespace ASP
                 Space(20) & "<div id=""divPatientGrid"" style=""box-sizing: border-box; width: 100%; height: 100%;" & vbCrLf &
                 Space(24) & "padding: 0px;"">" & vbCrLf & Space(24)))
             parser.AddParsedSubObject(BuildGrdPatients())
-            parser.AddParsedSubObject(New LiteralControl(vbCrLf & Space(24) & vbCrLf &
+            parser.AddParsedSubObject(New LiteralControl(vbCrLf & Space(20) & "</div>" & vbCrLf & Space(20) & "<div id=""SearchListByVisitDiv"">" & vbCrLf &
                 Space(24) & "<div id=""divOPListBS"">" & vbCrLf & Space(28)))
             parser.AddParsedSubObject(BuildGrdViewOPVisitSearch())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & Space(24) & "</div>" & vbCrLf &
@@ -1362,7 +1362,7 @@ Namespace ASP
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & Space(4) & "<div id=""divErrorMessage"">" & vbCrLf & Space(4) & "</div>" & vbCrLf & Space(4)))
             parser.AddParsedSubObject(BuildHdnModule())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & Space(4) & "<div id=""appcontrol"">" & vbCrLf &
-                Space(8) & "<div id=""selModule"" style=""height: 31px; width: 99%; margin-bottom: 1px; background-color: #AEE4F1;" & vbCrLf &
+                Space(8) & "<div id=""DivOPIP"" style=""height: 31px; width: 99%; margin-bottom: 1px; background-color: #AEE4F1;" & vbCrLf &
                 Space(12) & "position: absolute; padding-top: 10px; padding-left: 1%; display: none"">" & vbCrLf & Space(12)))
             parser.AddParsedSubObject(BuildOptOP())
             parser.AddParsedSubObject(New LiteralControl("<label for=""OptOP""" & vbCrLf &
