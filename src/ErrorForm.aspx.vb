@@ -9,6 +9,6 @@ Public Class ErrorForm
     Protected lblMessage As Label
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        lblMessage.Text = Request("Message")
+        lblMessage.Text = Server.HtmlEncode(Request("Message"))
     End Sub
 End Class

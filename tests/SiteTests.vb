@@ -50,7 +50,7 @@ Public Class SiteTests
     End Sub
 
     <Theory>
-    <InlineData("Give atleast one search criteria", "txtSearchGender", "")>
+    <InlineData("Give atleast one search criteria", "txtSearchPatientID", "")>
     <InlineData("Choose a valid gender from M/F/T/O", "txtSearchGender", "X")>
     <InlineData("Invalid Date Format", "txtSearchDOB", "1980-03-15")>
     <InlineData("Please select a valid doctor", "txtDoctor", "DR ONE")>
@@ -81,6 +81,7 @@ Public Class SiteTests
         Dim b As New Browser("U2")
         b.Get(Browser.PageUrl)
         b.Post(Search, "chkVisitSearch", "on", "txtSearchFullName", "SMITH", "txtSearchMobile", "9")
+        Assert.NotEmpty(b.GridPatients("GrdViewOPVisitSearch"))
         b.Post("btnClear")
         Assert.Empty(b.GridPatients("GrdViewOPVisitSearch"))
         Assert.DoesNotContain(b.Fields(), Function(f) f.Key.StartsWith(Browser.Prefix & "txt") AndAlso f.Value <> "")
