@@ -26,6 +26,11 @@ INSERT INTO patient VALUES
     ('HN000007', 'MRS', 'SARA WILLIAMS',   'F', '1970-04-18', '+96897890123', 'SARA.W@MAIL.COM',       'BRITISH', 'GB7004180',    NULL),
     ('HN000008', 'MR',  'JOHN PETER',      'M', '1966-08-25', '+96898901234', 'JOHN.PETER@MAIL.COM',   'FILIPINO','PH6608250',    NULL);
 
+-- Twelve more, so that a search for nationality KENYAN fills more than one page.
+INSERT INTO patient
+    SELECT 'HN0001' || lpad(n::text, 2, '0'), 'MR', 'WANJIKU KAMAU ' || n, 'M', '2001-02-03', '+9689900' || lpad(n::text, 4, '0'), NULL, 'KENYAN', 'KE200' || n, NULL
+    FROM generate_series(1, 12) n;
+
 INSERT INTO visitdetl VALUES
     (1001, 'HN000001', 'D01', '2026-11-02 09:30', 1),
     (1002, 'HN000001', 'D02', '2026-12-01 10:00', 2),
@@ -34,6 +39,8 @@ INSERT INTO visitdetl VALUES
     (1005, 'HN000005', 'D02', '2026-12-10 16:20', 5),
     (1006, 'HN000006', 'D01', '2026-10-14 12:00', 6),
     (1007, 'HN000008', 'D03', '2026-12-11 09:10', 7);
+
+INSERT INTO visitdetl SELECT 1100 + n, 'HN0001' || lpad(n::text, 2, '0'), 'D02', '2026-12-14 10:00', 100 + n FROM generate_series(1, 12) n;
 
 INSERT INTO ipadmiss VALUES
     ('IP0001', 'HN000004', 'D02', '2026-12-03 14:00', NULL, 11, 21),
