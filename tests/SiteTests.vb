@@ -88,13 +88,16 @@ Public Class SiteTests
         Assert.False(b.Fields().ContainsKey(Browser.Prefix & "chkVisitSearch"))
     End Sub
 
-    <Fact>
-    Public Sub PagerShowsTheNextTenRows()
+    ' A page holds 10 rows, or as many as the page's script puts into hidHeight.
+    <Theory>
+    <InlineData("", 10, "Page$2")>
+    <InlineData("5", 5, "Page$3")>
+    Public Sub PagerShowsAPageOfRowsThenTheRest(ByVal sHidHeight As String, ByVal iPageSize As Integer, ByVal sLastPage As String)
         Dim b As New Browser("U2")
         b.Get(Browser.PageUrl)
-        b.Post(Search, "txtSearchNationality", "KENYAN")
-        Assert.Equal(10, b.GridPatients("grdPatients").Length)
-        b.Post("grdPatients", "__EVENTARGUMENT", "Page$2")
+        b.Post(Search, "txtSearchNationality", "KENYAN", "hidHeight", sHidHeight)
+        Assert.Equal(iPageSize, b.GridPatients("grdPatients").Length)
+        b.Post("grdPatients", "__EVENTARGUMENT", sLastPage)
         Assert.Equal({"HN000111", "HN000112"}, b.GridPatients("grdPatients"))
     End Sub
 
