@@ -262,7 +262,7 @@ Partial Class CareDesk_PatientSearch
             If txtSearchPatientID.Value.Trim.Length > 0 Then
                 Dim objPatient As New PatientBLL
                 txtSearchPatientID.Value = objPatient.PatientNumberConvert(txtSearchPatientID.Value.Trim)
-                RunScript("$('#txtSearchPatientID').val('" & txtSearchPatientID.Value & "')")
+                RunScript("$('#txtSearchPatientID').val('" & HttpUtility.JavaScriptStringEncode(txtSearchPatientID.Value) & "');")
                 objCriteria.Add("PtNo", "=", (txtSearchPatientID.Value.Trim), "AND")
             End If
 
@@ -386,6 +386,8 @@ Partial Class CareDesk_PatientSearch
                 RunScript("$('#divPatientGrid').show();", True)
             End If
         Catch ex As Exception
+            _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            ShowMessage("Failed to Search Patient Details.")
             dt.Dispose()
         End Try
     End Sub
@@ -453,7 +455,7 @@ Partial Class CareDesk_PatientSearch
             If txtSearchPatientID.Value.Trim.Length > 0 Then
                 Dim objPatient As New PatientBLL
                 txtSearchPatientID.Value = objPatient.PatientNumberConvert(txtSearchPatientID.Value.Trim)
-                RunScript("$('#txtSearchPatientID').val('" & txtSearchPatientID.Value & "')")
+                RunScript("$('#txtSearchPatientID').val('" & HttpUtility.JavaScriptStringEncode(txtSearchPatientID.Value) & "');")
                 SearchDictionary.AppendLine(" A.Pt_No = '" & txtSearchPatientID.Value.Trim.Replace("'", "''") & "'  AND")
             End If
 
@@ -571,6 +573,7 @@ Partial Class CareDesk_PatientSearch
             End If
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            ShowMessage("Failed to Search Patient Details.")
         Finally
             _genFun.RunScript(Me, "$('#DoctorContentPlaceHolder_selOPIPFilter').show()", True)
         End Try

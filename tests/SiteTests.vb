@@ -47,6 +47,12 @@ Public Class SiteTests
         b.Post(Search, "txtSearchDOB", "", "txtSearchFullName", "NOBODY")
         Assert.Empty(b.GridPatients("grdPatients"))
         Assert.Contains("$('#divNoItemFound').show();", b.Page)
+        ' A quote in the patient number stays inside the script's string, and the script ends before the next one.
+        b.Post(Search, "txtSearchFullName", "", "txtSearchPatientID", "HN000001'")
+        Assert.Contains("$('#txtSearchPatientID').val('HN000001\u0027');", b.Page)
+        b.Post(Search, "txtSearchPatientID", "HN000001", "hidHeight", "99999999999")
+        Assert.Contains("$('#divMessage').html('Failed to Search Patient Details.');", b.Page)
+        Assert.Contains("Method : SearchPatient ,", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/App_Data/ErrorLog.txt")))
     End Sub
 
     <Theory>
@@ -74,6 +80,8 @@ Public Class SiteTests
         Assert.Empty(b.GridPatients("GrdViewOPVisitSearch"))
         Assert.Contains("$('#SearchListByVisitDiv').show();", b.Page)
         Assert.Matches("</div>\s*<div id=""SearchListByVisitDiv"">\s*<div id=""divOPListBS"">", b.Page)
+        b.Post(Search, "txtSearchFullName", "", "txtSearchPatientID", "HN000002'")
+        Assert.Contains("$('#txtSearchPatientID').val('HN000002\u0027');", b.Page)
     End Sub
 
     <Fact>

@@ -51,7 +51,7 @@ Namespace ASP
                 "        var currentpage = currentModule + "" - "" + window.location.pathname.substr(window.location.pathname.lastIndexOf('/') + 1);" & vbCrLf & vbCrLf &
                 "        // Help model" & vbCrLf &
                 "        sessionStorage.setItem(""currentpage"", currentpage);" & vbCrLf & vbCrLf &
-                "        var LoggedUser = """)
+                "        var LoggedModule = """)
             writer.Write(HttpUtility.JavaScriptStringEncode(Request("DModule")))
             writer.Write("""; // Passing LoggedModule Token to JavaScript" & vbCrLf &
                 "        var DoCode = """)
